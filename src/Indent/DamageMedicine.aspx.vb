@@ -478,8 +478,6 @@ Public Class Indent_DamageMedicine
                     For row_no As Integer = 0 To RptrDeptIssueTable.Items.Count - 1
 
                         dr = dt.NewRow()
-                        rowvalue = rowvalue + 1
-                        dr("slno") = rowvalue
                         dr("ItemSlno") = CType(.Items(row_no).FindControl("hdnItemId"), HtmlInputHidden).Value
                         dr("DbSerialNo") = CType(.Items(row_no).FindControl("hdnDBSerialNo"), HtmlInputHidden).Value
                         dr("item") = CType(.Items(row_no).FindControl("hdnItem"), HtmlInputHidden).Value
