@@ -101,4 +101,20 @@ Public Class EntryTests
         Assert.Contains("name=""SaveButton""", _client.Html)
         Assert.Contains("changeToPageLoadView();", _client.Html)
     End Sub
+
+    <Fact>
+    Public Sub PrintShowsTheSavedEntryOrNotFound()
+        Dim _client = SiteClient.SignedIn()
+        Dim _dmNo = _client.SaveEntry("Print me", "AMX 5", "NS 2")
+        _client.PostBack("MsgButton")
+        Dim _html = _client.Http.GetStringAsync("/Indent/DamageMedicinePrint.aspx?Serial=" & _client.Fields("hdnSerial")).Result
+        Assert.Matches("<td[^>]*>" & _dmNo & "</td>\s*<td>Date</td>\s*<td[^>]*>" & SiteClient.Today & "</td>\s*<td>Outlet</td>\s*<td[^>]*>Main Pharmacy</td>", _html)
+        Assert.Matches("<td>AMX</td>\s*<td>Amoxicillin 250mg Cap</td>\s*<td>A201</td>\s*<td>Box</td>\s*<td[^>]*>5\.00</td>\s*<td[^>]*>120\.000</td>\s*<td[^>]*>30\.00</td>", _html)
+        Assert.Contains(">Print me</td>", _html)
+        Assert.Contains("Total <span id=""spnTotal"">100.00</span>", _html)
+        Assert.Contains("window.print();", _html)
+        _html = _client.Http.GetStringAsync("/Indent/DamageMedicinePrint.aspx?Serial=999999").Result
+        Assert.Contains("Damage entry not found.", _html)
+        Assert.DoesNotContain("window.print();", _html)
+    End Sub
 End Class
