@@ -11,6 +11,10 @@
     <link href="../jqueryui/css/cupertino/jquery-ui-1.10.0.custom.css" rel="stylesheet"
         type="text/css" />
     <link href="../CSS/jquery-DT-pagination.css" rel="stylesheet" type="text/css" />
+    <link href="../node_modules/jquery-ui/dist/themes/base/jquery-ui.min.css" rel="stylesheet" type="text/css" />
+    <script src="../node_modules/jquery/dist/jquery.min.js" type="text/javascript"></script>
+    <script src="../node_modules/jquery-ui/dist/jquery-ui.min.js" type="text/javascript"></script>
+    <script src="DamageMedicine.js" type="text/javascript"></script>
     <script language="javascript" type="text/javascript">
         function ShowMessage(MessageArgs, MessageType) {
             $("#" + "<%=MsgButton.ClientId %>").click();
