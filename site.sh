@@ -5,7 +5,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 root=$PWD port=${PORT:-8080} fcgi=${FCGI_PORT:-9000} run=/tmp/damage-site
-export MONO_IOMAP=all PATH="$root/stubs:$PATH" SITE_URL="http://127.0.0.1:$port"
+export PATH="$root/stubs:$PATH" SITE_URL="http://127.0.0.1:$port"
 
 build() {
     (cd src && npm ci --no-audit --no-fund --loglevel=error)
