@@ -9,6 +9,15 @@ var batchFields = {
     hid_txcode: "hdn_txCode"
 };
 
+// Save does not post while the entry's month is closed: caught before the button's own postback.
+document.addEventListener("click", function (e) {
+    if (monthClosed && e.target.id == "SaveButton") {
+        e.stopPropagation();
+        e.preventDefault();
+        ShowError("Warning", "The month is closed: the entry cannot be saved");
+    }
+}, true);
+
 function entry(name) {
     return $("[id$='_" + name + "']");
 }
@@ -34,16 +43,6 @@ function pageLoadBaseJquery() {
         .on("click.damage", "[id$='_StoreReqImagebtnAdd']", function () {
             entry("txt_QOH").add(entry("txt_Rate")).add(entry("txt_type")).add(entry("txt_amount")).prop("disabled", false);
         });
-    if (!document.monthCheckWired) {
-        document.monthCheckWired = true;
-        document.addEventListener("click", function (e) {
-            if (monthClosed && e.target.id == "SaveButton") {
-                e.stopPropagation();
-                e.preventDefault();
-                ShowError("Warning", "The month is closed: the entry cannot be saved");
-            }
-        }, true);
-    }
     pageMethod("CheckMonthlyProcessexists", { paramData: $.trim($("#div_date").text()) }, function (result) {
         monthClosed = result == 1;
         if (monthClosed) ShowError("Warning", "The month is closed: the entry cannot be saved");
