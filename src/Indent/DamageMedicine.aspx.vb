@@ -448,6 +448,10 @@ Public Class Indent_DamageMedicine
                             CType(_orow.FindControl("txt_batch"), HtmlInputText).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnbatch"), HtmlInputHidden).Value
                             CType(_orow.FindControl("txt_QOH"), HtmlInputText).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnqoh"), HtmlInputHidden).Value
                             CType(_orow.FindControl("hdn_ItnPack"), HtmlInputHidden).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidpack"), HtmlInputHidden).Value
+                            CType(_orow.FindControl("hdn_ItnStrip"), HtmlInputHidden).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidstrip"), HtmlInputHidden).Value
+                            CType(_orow.FindControl("hdn_BreakQty"), HtmlInputHidden).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidbreakqty"), HtmlInputHidden).Value
+                            CType(_orow.FindControl("hid_MrpType"), HtmlInputHidden).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidItcMrptype"), HtmlInputHidden).Value
+                            CType(_orow.FindControl("hidMrp"), HtmlInputHidden).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidItnMrp"), HtmlInputHidden).Value
                             CType(_orow.FindControl("txt_Rate"), HtmlInputText).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnrate"), HtmlInputHidden).Value
                             CType(_orow.FindControl("txt_IssueQty"), HtmlInputText).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnissueqty"), HtmlInputHidden).Value
                             CType(_orow.FindControl("hdn_Breakable"), HtmlInputHidden).Value = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidbreakable"), HtmlInputHidden).Value

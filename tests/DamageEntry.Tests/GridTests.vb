@@ -44,18 +44,23 @@ Public Class GridTests
     <Fact>
     Public Sub EditRowTakesTheLineBackAndAddReplacesIt()
         Dim _client = SiteClient.SignedIn()
-        _client.AddLine("PCM", "3")
+        _client.AddLine("AMX", "4")
         _client.AddLine("NS", "2")
         _client.PostBack(Regex.Match(_client.Html, "name=""([^""]+DietListingimgEdit)""").Groups(1).Value)
         Dim _prefix = _client.EntryRow()
-        Assert.Equal("Paracetamol 500mg Tab", _client.Fields(_prefix & "txt_MedList"))
-        Assert.Equal("P101", _client.Fields(_prefix & "txt_batch"))
-        Assert.Equal("3", _client.Fields(_prefix & "txt_IssueQty"))
+        Assert.Equal("Amoxicillin 250mg Cap", _client.Fields(_prefix & "txt_MedList"))
+        Assert.Equal("A201", _client.Fields(_prefix & "txt_batch"))
+        Assert.Equal("4", _client.Fields(_prefix & "txt_IssueQty"))
         Assert.Equal("70", _client.Div("div_amount"))
-        _client.Fields(_prefix & "txt_IssueQty") = "4"
+        _client.Fields(_prefix & "txt_IssueQty") = "2"
         _client.PostBack(_prefix & "StoreReqImagebtnAdd")
-        Assert.Equal({"4", "2"}, _client.Lines("hdnissueqty"))
-        Assert.Equal("150.00", _client.Div("div_amount"))
+        Assert.Equal({"2", "2"}, _client.Lines("hdnissueqty"))
+        Assert.Equal({"12.00", "70.00"}, _client.Lines("hdnamount"))
+        Assert.Equal("82.00", _client.Div("div_amount"))
+        _client.ViewEntry(_client.SaveEntry("Edited"))
+        Assert.Equal({"10", "1"}, _client.Lines("hidstrip"))
+        Assert.Equal({"B", "U"}, _client.Lines("hidItcMrptype"))
+        Assert.Equal({"150.0000", "40.0000"}, _client.Lines("hidItnMrp"))
     End Sub
 
     <Fact>
