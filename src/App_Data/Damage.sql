@@ -26,12 +26,14 @@ INSERT INTO outlet VALUES ('OP01', 'Main Pharmacy'), ('OP02', 'Ward Pharmacy');
 INSERT INTO users VALUES ('U01', 'Anna Joseph'), ('U02', 'Rahul Menon');
 INSERT INTO item VALUES ('IT001', 'Paracetamol 500mg Tab', 'PCM', 'MC1', 'Analgesic', 'TX5'),
     ('IT002', 'Amoxicillin 250mg Cap', 'AMX', 'MC2', 'Antibiotic', 'TX5'),
-    ('IT003', 'Saline 500ml Bottle', 'NS', 'MC3', 'IV Fluid', 'TX12');
+    ('IT003', 'Saline 500ml Bottle', 'NS', 'MC3', 'IV Fluid', 'TX12'),
+    ('IT004', 'Children''s Cough Syrup 100ml', 'CSY', 'MC4', 'Syrup', 'TX5');
 INSERT INTO item_stock (ou_code, it_code, batch, itd_expdate, itn_qty, itn_prate, itn_mrp, itc_mrptype, itn_strip, itn_pack,
     itc_breakable, itc_doctype, itc_docno, itc_purtype) VALUES
     ('OP01', 'IT001', 'P101', '2028-06-30', 100, 20.0000, 25.0000, 'S', 10, 1, 'Y', 'GRN', '000101', 'Strip'),
     ('OP01', 'IT001', 'P102', '2028-12-31', 50, 22.0000, 27.0000, 'S', 10, 1, 'Y', 'GRN', '000102', 'Strip'),
     ('OP01', 'IT002', 'A201', '2028-03-31', 40, 120.0000, 150.0000, 'B', 10, 2, 'Y', 'GRN', '000103', 'Box'),
     ('OP01', 'IT003', 'N301', '2029-01-31', 30, 35.0000, 40.0000, 'U', 1, 1, 'N', 'GRN', '000104', 'No'),
-    ('OP02', 'IT001', 'P103', '2028-09-30', 60, 21.0000, 26.0000, 'S', 10, 1, 'Y', 'GRN', '000105', 'Strip');
+    ('OP02', 'IT001', 'P103', '2028-09-30', 60, 21.0000, 26.0000, 'S', 10, 1, 'Y', 'GRN', '000105', 'Strip'),
+    ('OP01', 'IT004', 'C401', '2028-10-31', 20, 45.0000, 55.0000, 'U', 1, 1, 'N', 'GRN', '000106', 'No');
 INSERT INTO monthly_process VALUES ('OP02', date_trunc('month', CURRENT_DATE)::date, 'O');

@@ -213,7 +213,7 @@
                                             <%#Container.DataItem("itemalias")%>
                                         </td>
                                         <td style="width: 25%" class=''>
-                                            <%#Container.DataItem("item")%>
+                                            <%#HttpUtility.HtmlEncode(Container.DataItem("item"))%>
                                         </td>
                                         <td style="width: 10%" class=''>
                                             <%#Container.DataItem("batch")%>

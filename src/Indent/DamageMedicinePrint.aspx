@@ -44,7 +44,7 @@
                 <tr>
                     <td><%#Container.DataItem("slno")%></td>
                     <td><%#Container.DataItem("itemalias")%></td>
-                    <td><%#Container.DataItem("item")%></td>
+                    <td><%#HttpUtility.HtmlEncode(Container.DataItem("item"))%></td>
                     <td><%#Container.DataItem("batch")%></td>
                     <td><%#Container.DataItem("type")%></td>
                     <td style="text-align: right"><%#Container.DataItem("issueqty")%></td>

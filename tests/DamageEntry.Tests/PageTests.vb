@@ -38,6 +38,8 @@ Public Class PageTests
         Assert.Contains("id='hdn_purtype' value='Strip'", _html)
         Assert.Contains("P101", _client.PageMethod("BindBatch", "{""itemCode"":""IT001""}"))
         Assert.Contains("Item Details Not Found.", _client.PageMethod("BindBatch", "{""itemCode"":""NOSUCH""}"))
+        _client.AddLine("CSY", "1")
+        Assert.Equal({"Children's Cough Syrup 100ml"}, _client.Lines("hdnItem"))
     End Sub
 
     <Theory>

@@ -68,7 +68,7 @@ Public Class SiteClient
                            "hdn_ItnStrip hdn_itnstrip", "hdn_ItnPack hdn_itnpack", "hdn_ItnLoose hdn_itnloose", "hid_Doctype hdn_itcDoctypeval",
                            "hid_docno hdn_itcdocnoval", "hid_itcSlno hdn_itcSlno", "hid_MrpType hdn_mrptype", "hidMrp hdn_itnMrp", "hid_mccode hdn_mcCode",
                            "hid_txcode hdn_txCode"}
-            Fields(_prefix & _pair.Split(" ")(0)) = Regex.Match(_row, "id='" & _pair.Split(" ")(1) & "' value='([^']*)'").Groups(1).Value
+            Fields(_prefix & _pair.Split(" ")(0)) = WebUtility.HtmlDecode(Regex.Match(_row, "id='" & _pair.Split(" ")(1) & "' value='([^']*)'").Groups(1).Value)
         Next
     End Sub
 
