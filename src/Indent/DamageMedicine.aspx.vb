@@ -236,9 +236,9 @@ Public Class Indent_DamageMedicine
                 Dim row_no As Integer
                 Dim _oFootctrl As Control
                 _oFootctrl = RptrDeptIssueTable.Controls(RptrDeptIssueTable.Controls.Count - 1).Controls(0)
-                Dim qty As Integer
+                Dim qty As Decimal
 
-                Dim qoh As Integer
+                Dim qoh As Decimal
 
 
                 If CType(_oFootctrl.FindControl("txt_MedList"), HtmlInputText).Value.Length = 0 Or CType(_oFootctrl.FindControl("hdnFooterMedCode"), HtmlInputHidden).Value.Length = 0 Then 'Verify the item was picked from the list
@@ -251,7 +251,7 @@ Public Class Indent_DamageMedicine
                     CType(_oFootctrl.FindControl("txt_batch"), HtmlInputText).Focus()
                     _genfun.RunScript(Me, "ResetRepeater();", False)
                     Exit Sub
-                ElseIf CType(_oFootctrl.FindControl("txt_IssueQty"), HtmlInputText).Value.Trim = "" Then
+                ElseIf Not IsNumeric(CType(_oFootctrl.FindControl("txt_IssueQty"), HtmlInputText).Value.Trim) Then
                     _genfun.RunScript(Me, "ShowError('Warning','Enter Quantity');", False)
                     CType(_oFootctrl.FindControl("txt_IssueQty"), HtmlInputText).Focus()
                     _genfun.RunScript(Me, "ResetRepeater();", False)
