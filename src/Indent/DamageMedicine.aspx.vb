@@ -701,7 +701,7 @@ Public Class Indent_DamageMedicine
 
                     _genfun.RunScript(Page, "$('.hide').hide();", True)
                     ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), "setalert", "<script language='javascript'>$('#BackButton').show();</script>", False)
-                    ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), "setalert", "<script language='javascript'>$('#btnPrint').show();</script>", False)
+                    ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), "setprint", "<script language='javascript'>$('#btnPrint').show();</script>", False)
 
                 End If
 
