@@ -130,6 +130,7 @@ Public Class Indent_DamageMedicine
                 Return "<div style='margin-top:10px' class='cssNoContent'>Item Details Not Found.</div>"
             End If
         Catch ex As Exception
+            _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex)
             Return Nothing
         End Try
     End Function
