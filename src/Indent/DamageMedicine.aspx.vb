@@ -641,29 +641,29 @@ Public Class Indent_DamageMedicine
             Dim damageMedicineItemList As DamageMedicineItemList
 
             Dim totalAmount As Double = 0
-            For kvar As Integer = 0 To RptrDeptIssueTable.Items.Count - 1
+            For row_no As Integer = 0 To RptrDeptIssueTable.Items.Count - 1
 
                 damageMedicineItemList = New DamageMedicineItemList
-                damageMedicineItemList.Itcode = CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnMedCode"), HtmlInputHidden).Value 'Item code
-                damageMedicineItemList.Doctype = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidItcDoctype"), HtmlInputHidden).Value
-                damageMedicineItemList.Docno = CType(RptrDeptIssueTable.Items(kvar).FindControl("hiditcDocno"), HtmlInputHidden).Value
-                damageMedicineItemList.ItcSlno = CType(RptrDeptIssueTable.Items(kvar).FindControl("hiditcItcSlno"), HtmlInputHidden).Value
-                damageMedicineItemList.Breakable = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidbreakable"), HtmlInputHidden).Value
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hidbreakqty"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.BreakQty = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidbreakqty"), HtmlInputHidden).Value
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hidItcMrptype"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.MrpType = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidItcMrptype"), HtmlInputHidden).Value
+                damageMedicineItemList.Itcode = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnMedCode"), HtmlInputHidden).Value 'Item code
+                damageMedicineItemList.Doctype = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidItcDoctype"), HtmlInputHidden).Value
+                damageMedicineItemList.Docno = CType(RptrDeptIssueTable.Items(row_no).FindControl("hiditcDocno"), HtmlInputHidden).Value
+                damageMedicineItemList.ItcSlno = CType(RptrDeptIssueTable.Items(row_no).FindControl("hiditcItcSlno"), HtmlInputHidden).Value
+                damageMedicineItemList.Breakable = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidbreakable"), HtmlInputHidden).Value
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hidbreakqty"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.BreakQty = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidbreakqty"), HtmlInputHidden).Value
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hidItcMrptype"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.MrpType = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidItcMrptype"), HtmlInputHidden).Value
 
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnissueqty"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.PhyQty = CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnissueqty"), HtmlInputHidden).Value
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hidstrip"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItnStrip = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidstrip"), HtmlInputHidden).Value Else damageMedicineItemList.ItnStrip = 1
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hidpack"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItnPack = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidpack"), HtmlInputHidden).Value Else damageMedicineItemList.ItnPack = 1
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnqoh"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.QOH = CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnqoh"), HtmlInputHidden).Value
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnqohLoose"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.QOHLoose = CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnqohLoose"), HtmlInputHidden).Value
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnissueqty"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.PhyQty = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnissueqty"), HtmlInputHidden).Value
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hidstrip"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItnStrip = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidstrip"), HtmlInputHidden).Value Else damageMedicineItemList.ItnStrip = 1
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hidpack"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItnPack = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidpack"), HtmlInputHidden).Value Else damageMedicineItemList.ItnPack = 1
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnqoh"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.QOH = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnqoh"), HtmlInputHidden).Value
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnqohLoose"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.QOHLoose = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnqohLoose"), HtmlInputHidden).Value
 
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hidItnMrp"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItnMrp = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidItnMrp"), HtmlInputHidden).Value
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hidItnMrp"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItnMrp = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidItnMrp"), HtmlInputHidden).Value
 
-                damageMedicineItemList.McCode = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidMcCode"), HtmlInputHidden).Value
-                damageMedicineItemList.TxCode = CType(RptrDeptIssueTable.Items(kvar).FindControl("hidTxCode"), HtmlInputHidden).Value
-                damageMedicineItemList.ItcBatchNo = CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnbatch"), HtmlInputHidden).Value
-                If CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnamount"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItAmount = CType(RptrDeptIssueTable.Items(kvar).FindControl("hdnamount"), HtmlInputHidden).Value
+                damageMedicineItemList.McCode = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidMcCode"), HtmlInputHidden).Value
+                damageMedicineItemList.TxCode = CType(RptrDeptIssueTable.Items(row_no).FindControl("hidTxCode"), HtmlInputHidden).Value
+                damageMedicineItemList.ItcBatchNo = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnbatch"), HtmlInputHidden).Value
+                If CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnamount"), HtmlInputHidden).Value <> "" Then damageMedicineItemList.ItAmount = CType(RptrDeptIssueTable.Items(row_no).FindControl("hdnamount"), HtmlInputHidden).Value
 
 
                 totalAmount += damageMedicineItemList.ItAmount
